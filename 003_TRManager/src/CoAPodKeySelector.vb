@@ -1,0 +1,22 @@
+Public Class CoAPodKeySelector
+    Public ReturnItems As New List(Of String)
+    Public Sub New(ByVal SelectedItems As List(Of String), ByVal Location As Point, ByVal Width As Integer)
+
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        ' Without Manual, Windows picks the start position and ignores the Location set below.
+        StartPosition = FormStartPosition.Manual
+        Me.Location = Location
+        Size = New Size(Width, Size.Height)
+
+
+        For Item As Integer = 0 To AttributeList.Items.Count - 1
+            ' Exact, case-sensitive match; names not in the list are ignored.
+            If SelectedItems.Contains(CStr(AttributeList.Items.Item(Item))) Then
+                AttributeList.SetItemChecked(Item, True)
+            End If
+        Next
+
+    End Sub
+End Class

@@ -1,0 +1,3 @@
+Friend Class UserControl1
+
+End Class
