@@ -6,7 +6,9 @@ Imports System.Reflection
 Namespace trfwmgr
 Module Firewall
 
-    Private fwProfile As NetFwTypeLib.INetFwProfile
+    ' An INetFwProfile, held as Object: Mono loads the types of a module's fields before Main
+    ' runs, and Main must first unpack the assembly that holds NetFwTypeLib.
+    Private fwProfile As Object
 
 
     ''' <summary>
