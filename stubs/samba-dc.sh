@@ -1,18 +1,19 @@
 #!/usr/bin/env bash
 # Stand-in for the Windows domain controller: starts Debian's Samba as an AD DC that serves
-# LDAP only, on 127.0.0.1:389, provisioned once into a folder of its own. Safe to run again.
-# The realm, domain and administrator password below are this script's own; the stub
-# directory classes (stubs/DirectoryServices) read them from the AD_* variables in the README.
+# LDAP only, on the loopback interface (port 389), provisioned once into a folder of its own. Safe to run again.
+# The realm and administrator password are this script's own, in stubs/ad.env, where the stub
+# directory classes (stubs/DirectoryServices) read them too.
 set -euo pipefail
+. "$(dirname "$0")/ad.env"
 DIR=${SAMBA_DC_DIR:-/var/tmp/security-dc}
-REALM=SECURITY.TEST
-PASS='Adm1n!Security'
+REALM=${AD_DOMAIN^^}
+PASS=$AD_PASSWORD
 if [ ! -f "$DIR/etc/smb.conf" ]; then
     rm -rf "$DIR"; mkdir -p "$DIR/etc" "$DIR/private" "$DIR/state" "$DIR/cache" "$DIR/lock"
     printf '[global]\n' > "$DIR/etc/smb.conf.in"
     samba-tool domain provision --configfile="$DIR/etc/smb.conf.in" --targetdir="$DIR" \
-        --realm=$REALM --domain=SECURITY --server-role=dc --dns-backend=NONE \
-        --adminpass="$PASS" --use-rfc2307 \
+        --realm=$REALM --domain=${REALM%%.*} --server-role=dc --dns-backend=NONE \
+        --adminpass="$PASS" \
         --option="server services = ldap" --option="interfaces = lo" \
         --option="bind interfaces only = yes" > "$DIR/provision.log" 2>&1
     # provision leaves this option out of smb.conf; a simple bind without TLS needs it
@@ -22,9 +23,9 @@ if ! pgrep -f "samba -D -s $DIR/etc/smb.conf" > /dev/null; then
     samba -D -s "$DIR/etc/smb.conf"
 fi
 for i in $(seq 1 60); do
-    if ldapsearch -x -H ldap://127.0.0.1 -D "administrator@$REALM" -w "$PASS" \
-        -b "DC=security,DC=test" -s base dn > /dev/null 2>&1; then
-        echo "samba DC ready on ldap://127.0.0.1"; exit 0
+    if ldapsearch -x -H "ldap://$AD_SERVER" -D "$AD_USER@$REALM" -w "$PASS" \
+        -b "" -s base dn > /dev/null 2>&1; then
+        echo "samba DC ready on ldap://$AD_SERVER"; exit 0
     fi
     sleep 1
 done

@@ -35,4 +35,14 @@ Public Class CASelector
             Me.ErrorMsg = ex.Message.Replace(vbCrLf, " ")
         End Try
     End Sub
+
+    Private Sub CASelector_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        If (e.KeyCode = Keys.Escape) Then
+            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+            Me.Close()
+        ElseIf (e.KeyCode = Keys.Enter) Then
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
+            Me.Close()
+        End If
+    End Sub
 End Class

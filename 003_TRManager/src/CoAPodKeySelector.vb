@@ -19,4 +19,16 @@ Public Class CoAPodKeySelector
         Next
 
     End Sub
+
+    Private Sub CoAPodKeySelector_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        If (e.KeyCode = Keys.Escape) Then
+            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+            Me.Close()
+        ElseIf (e.KeyCode = Keys.Enter) Then
+            ReturnItems.Clear()
+            ReturnItems.AddRange(AttributeList.CheckedItems.Cast(Of String))
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
+            Me.Close()
+        End If
+    End Sub
 End Class
