@@ -423,7 +423,7 @@ Public Class ADDGUM
         If UsersGroup.SelectedItems.Count > 1 Then
             StatusLabel.Text = "Remove user '" & UserList.SelectedItems(0).Text & "' from selected groups."
         Else
-            StatusLabel.Text = "Remove user '" & UserList.SelectedItems(0).Text & "' from '" & GroupList.SelectedItems(0).Text & "' group."
+            StatusLabel.Text = "Remove user '" & UserList.SelectedItems(0).Text & "' from '" & UsersGroup.SelectedItems(0).Text & "' group."
         End If
 
     End Sub

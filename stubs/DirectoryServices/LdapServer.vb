@@ -25,19 +25,26 @@ Friend Module LdapServer
         Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29")
     End Function
 
-    ''' <summary>Connects and binds as the logged-on user, runs the action and disconnects.</summary>
+    ' Connections stay open for the life of the process: Disconnect in Mono's Novell.Directory.Ldap
+    ' aborts its reader thread, which was seen to bring down the runtime.
+    Private ReadOnly Connections As New Dictionary(Of String, LdapConnection)
+
+    ''' <summary>Runs the action on a connection to the host, bound as the logged-on user.</summary>
     Friend Function WithLdap(Of T)(ByVal host As String, ByVal action As Func(Of LdapConnection, T)) As T
         If host = "" Then Throw New Runtime.InteropServices.COMException("The specified domain either does not exist or could not be contacted.")
         Dim user As String = Setting("AD_USER")
         If Not user.Contains("@") AndAlso Not user.Contains("=") Then user &= "@" & Setting("AD_DOMAIN")
-        Dim conn As New LdapConnection()
-        Try
-            conn.Connect(host, 389)
-            conn.Bind(3, user, Setting("AD_PASSWORD"))
+        Dim key As String = host & vbLf & user & vbLf & Setting("AD_PASSWORD")
+        SyncLock Connections
+            Dim conn As LdapConnection = Nothing
+            If Not Connections.TryGetValue(key, conn) OrElse Not conn.Connected Then
+                conn = New LdapConnection()
+                conn.Connect(host, 389)
+                conn.Bind(3, user, Setting("AD_PASSWORD"))
+                Connections(key) = conn
+            End If
             Return action(conn)
-        Finally
-            If conn.Connected Then conn.Disconnect()
-        End Try
+        End SyncLock
     End Function
 
     Friend Function Search(ByVal host As String, ByVal base As String, ByVal scope As Integer, ByVal filter As String, ByVal attrs As String()) As List(Of LdapEntry)
