@@ -4,7 +4,7 @@ Public Class ManagerForm
     ''' </summary>
     Public PIN As String
 
-    Private ReadOnly SettingsFile As String = My.Application.Info.DirectoryPath & "\TRManager.dat"
+    Friend ReadOnly SettingsFile As String = My.Application.Info.DirectoryPath & "\TRManager.dat"
 
     Private Sub ManagerForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Progress("Reading the computer's domain")

@@ -1,7 +1,6 @@
 Imports ADGUM
 
 ''' <summary>ADDGUM as the program loads it, against users and groups made on the server.</summary>
-<Collection("Forms")>
 Public Class AdgumTests
 
     Private Shared Function Start() As ADDGUM

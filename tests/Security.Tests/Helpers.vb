@@ -1,5 +1,8 @@
 Imports System.Reflection
 
+' Every test opens forms and answers dialogs, which must not meet another test's.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Users and groups made on the directory server (stubs/samba-dc.sh) with ldap-utils, and a
 ''' user's actions on the forms: events raised as Windows Forms raises them, and answers to dialogs.
