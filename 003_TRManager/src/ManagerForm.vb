@@ -17,7 +17,6 @@ Public Class ManagerForm
         DomainList.SelectedIndex = 0
 
         Progress("Reading settings")
-        Dim Splash As SplashScreen = CType(My.Application.SplashScreen, SplashScreen)
         If Splash IsNot Nothing Then Splash.CloseSplash()
 
         Using Prompt As New PIN("")
@@ -46,8 +45,16 @@ Public Class ManagerForm
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The splash the application framework shows while the window loads; none when started otherwise.
+    ''' </summary>
+    Private ReadOnly Property Splash As SplashScreen
+        Get
+            Return CType(My.Application.SplashScreen, SplashScreen)
+        End Get
+    End Property
+
     Private Sub Progress(ByVal Message As String)
-        Dim Splash As SplashScreen = CType(My.Application.SplashScreen, SplashScreen)
         If Splash IsNot Nothing Then
             Splash.DisplayProgress(Message)
             Splash.PerformProgress()

@@ -225,10 +225,7 @@ Namespace System.DirectoryServices.AccountManagement
                 mods.Add(New LdapModification(If(change.Value, LdapModification.ADD, LdapModification.DELETE), New LdapAttribute("member", change.Key)))
             Next
             Members.Changes.Clear()
-            If mods.Count > 0 Then WithLdap(Context.Host, Function(conn)
-                                                             conn.Modify(Entry.DistinguishedName, mods.ToArray())
-                                                             Return True
-                                                         End Function)
+            Modify(Context.Host, Entry.DistinguishedName, mods)
             MyBase.Save()
         End Sub
     End Class

@@ -53,10 +53,7 @@ Namespace System.DirectoryServices
     Public Class DirectoryEntry
         Implements IDisposable
 
-        Private ReadOnly Host As String
-        Private ReadOnly DN As String
         Private Loaded As PropertyCollection
-        Private ReadOnly EntryName As String
 
         ''' <summary>Binds to the root of the computer's domain as the logged-on user.</summary>
         Public Sub New()
@@ -67,14 +64,14 @@ Namespace System.DirectoryServices
         Public Sub New(ByVal path As String)
             Me.Path = path
             If path.StartsWith("WinNT://", StringComparison.OrdinalIgnoreCase) Then
-                EntryName = path.Substring(8).Split(","c)(0).Split("/"c).Last()
+                Name = path.Substring(8).Split(","c)(0).Split("/"c).Last()
                 Loaded = New PropertyCollection
-                Loaded("name").Add(EntryName)
+                Loaded("name").Add(Name)
             Else
                 Dim rest As String = path.Substring(path.IndexOf("//") + 2)
-                Host = rest.Split("/"c)(0)
-                DN = If(rest.Contains("/"), rest.Substring(rest.IndexOf("/") + 1), "")
-                EntryName = DN.Split(","c)(0)
+                Server = rest.Split("/"c)(0)
+                DistinguishedName = If(rest.Contains("/"), rest.Substring(rest.IndexOf("/") + 1), "")
+                Name = DistinguishedName.Split(","c)(0)
             End If
         End Sub
 
@@ -89,28 +86,14 @@ Namespace System.DirectoryServices
         Public ReadOnly Property Path As String
 
         Public ReadOnly Property Name As String
-            Get
-                Return EntryName
-            End Get
-        End Property
-
         Friend ReadOnly Property Server As String
-            Get
-                Return Host
-            End Get
-        End Property
-
         Friend ReadOnly Property DistinguishedName As String
-            Get
-                Return DN
-            End Get
-        End Property
 
         Public ReadOnly Property Properties As PropertyCollection
             Get
                 If Loaded Is Nothing Then
-                    Dim found As List(Of LdapEntry) = Search(Host, DN, LdapConnection.SCOPE_BASE, "(objectClass=*)", Nothing)
-                    Loaded = New DirectoryEntry(Host, found(0)).Loaded
+                    Dim found As List(Of LdapEntry) = Search(Server, DistinguishedName, LdapConnection.SCOPE_BASE, "(objectClass=*)", Nothing)
+                    Loaded = New DirectoryEntry(Server, found(0)).Loaded
                 End If
                 Return Loaded
             End Get
@@ -136,10 +119,7 @@ Namespace System.DirectoryServices
                 mods.Add(New LdapModification(If(values.Count = 0, LdapModification.DELETE, LdapModification.REPLACE), attr))
                 values.Changed = False
             Next
-            If mods.Count > 0 Then WithLdap(Host, Function(conn)
-                                                     conn.Modify(DN, mods.ToArray())
-                                                     Return True
-                                                 End Function)
+            Modify(Server, DistinguishedName, mods)
         End Sub
 
         ''' <summary>For "WinNT://.,computer", this machine's groups (schema "group") and users ("user").</summary>

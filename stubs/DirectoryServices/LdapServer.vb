@@ -47,6 +47,14 @@ Friend Module LdapServer
         End SyncLock
     End Function
 
+    ''' <summary>Applies the modifications to the entry, when there are any.</summary>
+    Friend Sub Modify(ByVal host As String, ByVal dn As String, ByVal mods As List(Of LdapModification))
+        If mods.Count > 0 Then WithLdap(host, Function(conn)
+                                                  conn.Modify(dn, mods.ToArray())
+                                                  Return True
+                                              End Function)
+    End Sub
+
     Friend Function Search(ByVal host As String, ByVal base As String, ByVal scope As Integer, ByVal filter As String, ByVal attrs As String()) As List(Of LdapEntry)
         Return WithLdap(host, Function(conn)
                                   Dim found As New List(Of LdapEntry)
