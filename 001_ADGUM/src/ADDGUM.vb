@@ -553,8 +553,9 @@ Public Class ADDGUM
                 Toogle(item.Name)
             Next
             ' The user list is rebuilt so disabled accounts change colour. Clearing the items also
-            ' drops the current selection.
+            ' drops the current selection, so the membership pane is set for no selected user.
             PopulateUserList()
+            PopulateUsersGroup()
         End If
 
     End Sub

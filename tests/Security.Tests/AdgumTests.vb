@@ -163,6 +163,8 @@ Public Class AdgumTests
                 form.ToogleStatusToolStripMenuItem.PerformClick()
                 Assert.Equal(0, CInt(Values(user, "userAccountControl").Single()) And 2)
                 Assert.NotEqual(Color.Red, form.UserList.Items(user).ForeColor)
+                SelectOnly(form.GroupList, "Domain Users")
+                Assert.False(form.UsersGroup.Enabled)
                 form.Disable(user)
                 form.Disable(user)
                 Assert.Equal(2, CInt(Values(user, "userAccountControl").Single()) And 2)
