@@ -25,12 +25,14 @@ Public Class ManagerForm
                 Return
             End If
         End Using
-        ' A wrong PIN decrypts to empty text, which leaves every field empty.
+        ' A wrong PIN decrypts to empty text, which leaves every field empty; it is not kept, so
+        ' closing the window leaves the file as it was.
         Dim Settings As String = ""
         If IO.File.Exists(SettingsFile) Then
             Using Des As New Simple3Des(PIN)
                 Settings = Des.DecryptData(IO.File.ReadAllText(SettingsFile))
             End Using
+            If Settings = "" Then PIN = Nothing
         End If
         Dim Lines() As String = (Settings & vbLf & vbLf).Split(CChar(vbLf))
         ADGroups.Text = Lines(0)

@@ -97,6 +97,10 @@ Public Class TRManagerTests
                  form = Start("4321")
                  Assert.Equal({"", "", ""}, {form.ADGroups.Text, form.TrustedCAs.Text, form.CoAPodKeys.Text})
                  form.Close()
+
+                 form = Start("1234")
+                 Assert.Equal("Domain Guests; Domain Users", form.ADGroups.Text)
+                 form.Close()
              End Sub)
     End Sub
 
