@@ -25,11 +25,13 @@ Module Firewall
             ' NetFwTypeLib types.
             If Dir(My.Application.Info.DirectoryPath & "\Interop.NetFwTypeLib.dll", FileAttribute.Normal) = "" Then
 
-                Using outFile As FileStream = File.Create(My.Application.Info.DirectoryPath & "\Interop.NetFwTypeLib.dll")
+                ' The resource is opened before the file is made, so a failure leaves no empty
+                ' file behind that the check above would take for an unpacked copy.
+                Using inFile As GZipStream = New GZipStream( _
+                Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("trfwmgr.Interop.NetFwTypeLib.dll.zip"), _
+                CompressionMode.Decompress)
 
-                    Using inFile As GZipStream = New GZipStream( _
-                    Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("tifwmgr.Interop.NetFwTypeLib.dll.zip"), _
-                    CompressionMode.Decompress)
+                    Using outFile As FileStream = File.Create(My.Application.Info.DirectoryPath & "\Interop.NetFwTypeLib.dll")
                         ' ReadByte returns -1 at end of stream, which ends the copy; any other
                         ' value is 0 to 255 and fits a Byte.
                         Dim i As Integer = inFile.ReadByte()
