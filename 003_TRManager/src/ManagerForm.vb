@@ -25,14 +25,18 @@ Public Class ManagerForm
                 Return
             End If
         End Using
-        ' A wrong PIN decrypts to empty text, which leaves every field empty; it is not kept, so
-        ' closing the window leaves the file as it was.
         Dim Settings As String = ""
         If IO.File.Exists(SettingsFile) Then
             Using Des As New Simple3Des(PIN)
-                Settings = Des.DecryptData(IO.File.ReadAllText(SettingsFile))
+                Try
+                    Settings = Des.DecryptData(IO.File.ReadAllText(SettingsFile))
+                Catch ex As Exception
+                    ' A wrong PIN or a damaged file leaves every field empty; the PIN is not kept,
+                    ' so closing the window leaves the file as it was.
+                    PIN = Nothing
+                    StatusLabel.Text = "Cannot read the settings. " & ex.Message.Replace(vbCrLf, " ")
+                End Try
             End Using
-            If Settings = "" Then PIN = Nothing
         End If
         Dim Lines() As String = (Settings & vbLf & vbLf).Split(CChar(vbLf))
         ADGroups.Text = Lines(0)

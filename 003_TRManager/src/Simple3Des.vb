@@ -84,7 +84,9 @@ Public NotInheritable Class Simple3Des
                 End Using
             End Using
         Catch
-
+            ' A wrong key or damaged text is the caller's to report; an empty result would pass
+            ' for an empty file.
+            Throw
         End Try
         Return plaintext
     End Function

@@ -96,6 +96,7 @@ Public Class TRManagerTests
 
                  form = Start("4321")
                  Assert.Equal({"", "", ""}, {form.ADGroups.Text, form.TrustedCAs.Text, form.CoAPodKeys.Text})
+                 Assert.StartsWith("Cannot read the settings. ", form.StatusLabel.Text)
                  form.Close()
 
                  form = Start("1234")
