@@ -18,17 +18,20 @@ Public Class ADGroupSelector
                 Using Context As New PrincipalContext(ContextType.Domain, DomainName)
                     Using GroupPrincipal As New GroupPrincipal(Context)
                         Using PrincipalSearcher As New PrincipalSearcher(GroupPrincipal)
-                            Dim Groups = (From principal In PrincipalSearcher.FindAll() Select principal).ToList
-                            Dim souted As List(Of Principal) = (From x In Groups Order By x.Name).ToList
-                            For Each Prin As Principal In souted
-                                ' List.Contains is case-sensitive against the lowercased name, so
-                                ' only lowercase entries in SelectedItems get ticked.
-                                If SelectedItems.Contains(Prin.Name.ToLowerInvariant) Then
-                                    Me.ADGroupList.Items.Add(Prin.Name, True)
-                                Else
-                                    Me.ADGroupList.Items.Add(Prin.Name, False)
-                                End If
-                            Next
+                            Using Results As PrincipalSearchResult(Of Principal) = PrincipalSearcher.FindAll()
+                                Dim Groups = (From principal In Results Select principal).ToList
+                                Dim souted As List(Of Principal) = (From x In Groups Order By x.Name).ToList
+                                For Each Prin As Principal In souted
+                                    ' List.Contains is case-sensitive against the lowercased name, so
+                                    ' only lowercase entries in SelectedItems get ticked.
+                                    If SelectedItems.Contains(Prin.Name.ToLowerInvariant) Then
+                                        Me.ADGroupList.Items.Add(Prin.Name, True)
+                                    Else
+                                        Me.ADGroupList.Items.Add(Prin.Name, False)
+                                    End If
+                                    Prin.Dispose()
+                                Next
+                            End Using
                         End Using
                     End Using
                 End Using

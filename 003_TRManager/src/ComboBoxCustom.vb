@@ -20,15 +20,17 @@ Public Class ComboBoxCustom
             'Get the item from the collection
             Dim item As ComboBoxItem = CType(Items.Item(e.Index), ComboBoxItem)
             'Create a solid brush with the item's forecolor
-            Dim br As Brush = New SolidBrush(item.ForeColor)
+            Using ForeBrush As New SolidBrush(item.ForeColor)
+                Dim br As Brush = ForeBrush
 
-            'If the item is selected, create a Yellow brush instead
-            If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
-                br = Brushes.Yellow
-            End If
+                'If the item is selected, create a Yellow brush instead
+                If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
+                    br = Brushes.Yellow
+                End If
 
-            'Draw the text
-            e.Graphics.DrawString(item.Text, Font, br, e.Bounds.X, e.Bounds.Y)
+                'Draw the text
+                e.Graphics.DrawString(item.Text, Font, br, e.Bounds.X, e.Bounds.Y)
+            End Using
         End If
     End Sub 'OnDrawItem
 
@@ -46,6 +48,8 @@ Public Class ComboBoxCustom
         End Get
         Set(ByVal value As Object)
             m_selectedValue = value
+            ' Selects the first item that holds the value, or none.
+            SelectedIndex = Items.Cast(Of ComboBoxItem).ToList.FindIndex(Function(Item) Object.Equals(Item.Value, value))
         End Set
     End Property
 
@@ -53,10 +57,12 @@ Public Class ComboBoxCustom
 
     Public Shadows Property SelectedText() As String
         Get
+            If SelectedIndex < 0 Then Return ""
             Return DirectCast(SelectedItem, ComboBoxItem).Text
         End Get
         Set(ByVal value As String)
             m_selectedText = value
+            SelectedIndex = Items.Cast(Of ComboBoxItem).ToList.FindIndex(Function(Item) Item.Text = value)
         End Set
     End Property
 

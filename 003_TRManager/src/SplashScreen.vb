@@ -40,7 +40,7 @@ Public NotInheritable Class SplashScreen
             End Try
         End Try
 
-        Me.VersionLabel.Text = "Version " & My.Application.Info.Version.ToString.Substring(0, 3)
+        Me.VersionLabel.Text = "Version " & My.Application.Info.Version.ToString(2)
     End Sub
 
     Public Sub SetMaximum()
@@ -90,11 +90,11 @@ Public Class MyProgressBar : Inherits ProgressBar
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-        Dim rec As Rectangle = e.ClipRectangle
+        Dim rec As Rectangle = Me.ClientRectangle
 
         rec.Width = CInt((rec.Width * (CType((Me.Value), Double) / Me.Maximum))) - 2
         If Windows.Forms.ProgressBarRenderer.IsSupported Then _
-            Windows.Forms.ProgressBarRenderer.DrawHorizontalBar(e.Graphics, e.ClipRectangle)
+            Windows.Forms.ProgressBarRenderer.DrawHorizontalBar(e.Graphics, Me.ClientRectangle)
         rec.Height = rec.Height - 2
         e.Graphics.FillRectangle(Brushes.OrangeRed, 1, 1, rec.Width, rec.Height)
 

@@ -160,6 +160,7 @@ Public Class TRManagerTests
                      combo.Items.Add(New ComboBoxItem("WWWW", True, Color.Red))
                      combo.Items.Add(New ComboBoxItem("machine", False))
                      Assert.Null(combo.SelectedValue)
+                     Assert.Equal("", combo.SelectedText)
                      combo.SelectedIndex = 1
                      Assert.Equal("machine", combo.SelectedText)
                      Assert.Equal(False, combo.SelectedValue)
