@@ -136,17 +136,19 @@ Public Class ADDGUM
         ' The list is not cleared here, so this must run only once, at load.
         Try
             Using gp As New PrincipalSearcher(New GroupPrincipal(Me.Context))
-                For Each g As Principal In gp.FindAll()
-                    Dim CN As String = g.Name
-                    Dim Description As String = g.Description
-                    Dim item As New ListViewItem
-                    ' Group keys keep their original case, while user and membership keys are
-                    ' lowercased.
-                    item.Name = CN
-                    item.Text = CN
-                    item.SubItems.Add(Description)
-                    GroupList.Items.Add(item)
-                Next
+                Using rs As PrincipalSearchResult(Of Principal) = gp.FindAll()
+                    For Each g As Principal In rs
+                        Dim CN As String = g.Name
+                        Dim Description As String = g.Description
+                        Dim item As New ListViewItem
+                        ' Group keys keep their original case, while user and membership keys are
+                        ' lowercased.
+                        item.Name = CN
+                        item.Text = CN
+                        item.SubItems.Add(Description)
+                        GroupList.Items.Add(item)
+                    Next
+                End Using
             End Using
 
         Catch ex As Exception
@@ -207,6 +209,8 @@ Public Class ADDGUM
             Using Searcher As New PrincipalSearcher(User)
                 User = Searcher.FindOne()
             End Using
+            ' Gone from the directory since the list was filled: no memberships to show.
+            If User Is Nothing Then Return
 
             Using UserPrincipal As PrincipalSearchResult(Of Principal) = User.GetGroups()
 
@@ -351,10 +355,18 @@ Public Class ADDGUM
 
     End Sub
 
+    ''' <summary>
+    ''' Whether the drag carries this list's selection, as the list's ItemDrag hands it on. Each
+    ''' list takes drops from the other one only.
+    ''' </summary>
+    Private Shared Function DraggedFrom(ByVal e As DragEventArgs, ByVal List As ListView) As Boolean
+        Return e.Data.GetData(GetType(ListView.SelectedListViewItemCollection)) Is List.SelectedItems
+    End Function
+
     Private Sub UsersGroup_DragEnter(sender As Object, e As DragEventArgs) Handles UsersGroup.DragEnter
 
         OldMessage = StatusLabel.Text
-        If UserList.SelectedItems.Count > 0 Then
+        If UserList.SelectedItems.Count > 0 AndAlso DraggedFrom(e, GroupList) Then
             e.Effect = DragDropEffects.Copy
             If UserList.SelectedItems.Count = 1 Then
                 If GroupList.SelectedItems.Count > 1 Then
@@ -381,7 +393,7 @@ Public Class ADDGUM
 
     Private Sub UsersGroup_DragOver(sender As Object, e As DragEventArgs) Handles UsersGroup.DragOver
 
-        e.Effect = DragDropEffects.Copy
+        If DraggedFrom(e, GroupList) Then e.Effect = DragDropEffects.Copy
 
     End Sub
 
@@ -409,7 +421,7 @@ Public Class ADDGUM
 
         If UsersGroup.SelectedItems.Count > 0 AndAlso UserList.SelectedItems.Count = 1 Then
             OldMessage = StatusLabel.Text
-            UsersGroup.DoDragDrop(GroupList.SelectedItems, DragDropEffects.Move)
+            UsersGroup.DoDragDrop(UsersGroup.SelectedItems, DragDropEffects.Move)
         End If
 
     End Sub
@@ -417,6 +429,7 @@ Public Class ADDGUM
     Private Sub GroupList_DragEnter(sender As Object, e As DragEventArgs) Handles GroupList.DragEnter
 
         OldMessage = StatusLabel.Text
+        If Not DraggedFrom(e, UsersGroup) Then Return
 
         e.Effect = DragDropEffects.Move
         StatusLabel.Text = "Terminate group membership for selected groups."
@@ -436,7 +449,7 @@ Public Class ADDGUM
 
     Private Sub GroupList_DragOver(sender As Object, e As DragEventArgs) Handles GroupList.DragOver
 
-        e.Effect = DragDropEffects.Move
+        If DraggedFrom(e, UsersGroup) Then e.Effect = DragDropEffects.Move
 
     End Sub
 

@@ -76,8 +76,9 @@ Public Module Helpers
         target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {args.GetType()}, Nothing).Invoke(target, {args})
     End Sub
 
-    Public Function Drop() As DragEventArgs
-        Return New DragEventArgs(Nothing, 0, 0, 0, DragDropEffects.All, DragDropEffects.None)
+    ''' <summary>A drag of the list's selection, as its ItemDrag hands it on.</summary>
+    Public Function Drop(ByVal from As ListView) As DragEventArgs
+        Return New DragEventArgs(New DataObject(from.SelectedItems), 0, 0, 0, DragDropEffects.All, DragDropEffects.None)
     End Function
 
     ''' <summary>
