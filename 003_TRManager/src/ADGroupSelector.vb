@@ -45,6 +45,7 @@ Public Class ADGroupSelector
                         Else
                             Me.ADGroupList.Items.Add(group.Name, False)
                         End If
+                        group.Dispose()
                     Next
                 End Using
             End If
