@@ -23,7 +23,7 @@ Partial Class PIN
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.OK_Button = New System.Windows.Forms.Button()
-        Me.Evl = New System.Windows.Forms.TextBox()
+        Me.PromptText = New System.Windows.Forms.TextBox()
         Me.SuspendLayout()
         '
         'OK_Button
@@ -35,14 +35,14 @@ Partial Class PIN
         Me.OK_Button.TabIndex = 0
         Me.OK_Button.Text = "Set"
         '
-        'Evl
+        'PromptText
         '
-        Me.Evl.ForeColor = System.Drawing.Color.Silver
-        Me.Evl.Location = New System.Drawing.Point(7, 6)
-        Me.Evl.Name = "Evl"
-        Me.Evl.Size = New System.Drawing.Size(45, 20)
-        Me.Evl.TabIndex = 1
-        Me.Evl.Text = "PIN?"
+        Me.PromptText.ForeColor = System.Drawing.Color.Silver
+        Me.PromptText.Location = New System.Drawing.Point(7, 6)
+        Me.PromptText.Name = "PromptText"
+        Me.PromptText.Size = New System.Drawing.Size(45, 20)
+        Me.PromptText.TabIndex = 1
+        Me.PromptText.Text = "PIN?"
         '
         'PIN
         '
@@ -51,7 +51,7 @@ Partial Class PIN
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(96, 32)
         Me.ControlBox = False
-        Me.Controls.Add(Me.Evl)
+        Me.Controls.Add(Me.PromptText)
         Me.Controls.Add(Me.OK_Button)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
         Me.KeyPreview = True
@@ -65,5 +65,5 @@ Partial Class PIN
 
     End Sub
     Friend WithEvents OK_Button As System.Windows.Forms.Button
-    Friend WithEvents Evl As System.Windows.Forms.TextBox
+    Friend WithEvents PromptText As System.Windows.Forms.TextBox
 End Class

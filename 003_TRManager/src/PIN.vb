@@ -15,12 +15,12 @@ Public Class PIN
     ''' <summary>
     ''' KeyPreview lets the form see these keys while the text box has focus.
     ''' </summary>
-    Private Sub AC_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub PIN_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If (e.KeyCode = Keys.Escape) Then
             Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             Me.Close()
         ElseIf (e.KeyCode = Keys.Enter) Then
-            ManagerForm.PIN = Evl.Text
+            ManagerForm.PIN = PromptText.Text
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         End If
@@ -28,34 +28,34 @@ Public Class PIN
 
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
         ' Trimming writes back into the box, so the stored PIN never has surrounding spaces.
-        Evl.Text = Evl.Text.Trim
+        PromptText.Text = PromptText.Text.Trim
 
         ' Text matching the hint in any letter case counts as no entry, so the dialog stays open.
-        If (Not (Evl.Text.ToLowerInvariant = "pin?")) Then
-            ManagerForm.PIN = Evl.Text
+        If (Not (PromptText.Text.ToLowerInvariant = "pin?")) Then
+            ManagerForm.PIN = PromptText.Text
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         End If
     End Sub
 
-    Private Sub PromptText_GotFocus(sender As Object, e As EventArgs) Handles Evl.GotFocus
-        If Evl.Text.Trim.ToLowerInvariant = "pin?" Then
-            Evl.Text = ""
-            Evl.ForeColor = Color.Black
+    Private Sub PromptText_GotFocus(sender As Object, e As EventArgs) Handles PromptText.GotFocus
+        If PromptText.Text.Trim.ToLowerInvariant = "pin?" Then
+            PromptText.Text = ""
+            PromptText.ForeColor = Color.Black
         End If
     End Sub
 
-    Private Sub PromptText_LostFocus(sender As Object, e As EventArgs) Handles Evl.LostFocus
+    Private Sub PromptText_LostFocus(sender As Object, e As EventArgs) Handles PromptText.LostFocus
         ' Whitespace-only text counts as empty and brings back the grey hint.
-        If String.IsNullOrEmpty(Evl.Text.Trim) Then
-            Evl.Text = "PIN?"
-            Evl.ForeColor = Color.Silver
+        If String.IsNullOrEmpty(PromptText.Text.Trim) Then
+            PromptText.Text = "PIN?"
+            PromptText.ForeColor = Color.Silver
         End If
     End Sub
 
-    Private Sub PromptText_TextChanged(sender As Object, e As EventArgs) Handles Evl.TextChanged
-        If Evl.Text.Trim.ToLowerInvariant <> "pin?" Then
-            Evl.ForeColor = Color.Black
+    Private Sub PromptText_TextChanged(sender As Object, e As EventArgs) Handles PromptText.TextChanged
+        If PromptText.Text.Trim.ToLowerInvariant <> "pin?" Then
+            PromptText.ForeColor = Color.Black
         End If
     End Sub
 End Class

@@ -33,7 +33,7 @@ Public Class TRManagerTests
                      dialog.Show()
                      dialog.OK_Button.PerformClick()
                      Assert.True(dialog.Visible)
-                     dialog.Evl.Text = " 1234 "
+                     dialog.PromptText.Text = " 1234 "
                      dialog.OK_Button.PerformClick()
                      Assert.Equal("1234", TRManager.My.MyProject.Forms.ManagerForm.PIN)
                      Assert.Equal(DialogResult.OK, dialog.DialogResult)
@@ -50,7 +50,7 @@ Public Class TRManagerTests
     Private Shared Function Start(ByVal pin As String) As ManagerForm
         Dim form As ManagerForm = TRManager.My.MyProject.Forms.ManagerForm
         OnNextDialog(Sub(dialog)
-                         CType(dialog, PIN).Evl.Text = pin
+                         CType(dialog, PIN).PromptText.Text = pin
                          Click(dialog, "Set")
                      End Sub)
         form.Show()
