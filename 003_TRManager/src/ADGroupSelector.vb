@@ -19,9 +19,8 @@ Public Class ADGroupSelector
                     Using GroupPrincipal As New GroupPrincipal(Context)
                         Using PrincipalSearcher As New PrincipalSearcher(GroupPrincipal)
                             Using Results As PrincipalSearchResult(Of Principal) = PrincipalSearcher.FindAll()
-                                Dim Groups = (From principal In Results Select principal).ToList
-                                Dim souted As List(Of Principal) = (From x In Groups Order By x.Name).ToList
-                                For Each Prin As Principal In souted
+                                Dim Sorted As List(Of Principal) = (From x In Results Order By x.Name).ToList
+                                For Each Prin As Principal In Sorted
                                     ' List.Contains is case-sensitive against the lowercased name, so
                                     ' only lowercase entries in SelectedItems get ticked.
                                     If SelectedItems.Contains(Prin.Name.ToLowerInvariant) Then

@@ -11,10 +11,10 @@ Public Class CoAPodKeySelector
         Size = New Size(Width, Size.Height)
 
 
-        For Item As Integer = 0 To AttributeList.Items.Count - 1
+        For Index As Integer = 0 To AttributeList.Items.Count - 1
             ' Exact, case-sensitive match; names not in the list are ignored.
-            If SelectedItems.Contains(CStr(AttributeList.Items.Item(Item))) Then
-                AttributeList.SetItemChecked(Item, True)
+            If SelectedItems.Contains(CStr(AttributeList.Items.Item(Index))) Then
+                AttributeList.SetItemChecked(Index, True)
             End If
         Next
 

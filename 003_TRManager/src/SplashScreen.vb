@@ -12,11 +12,11 @@ Public NotInheritable Class SplashScreen
     Private Function IsDomainAdmin(ByVal identity As WindowsIdentity) As Boolean
         Try
             Using de As DirectoryEntry = ActiveDirectory.Domain.GetDomain(New ActiveDirectory.DirectoryContext(ActiveDirectory.DirectoryContextType.Domain, ActiveDirectory.Domain.GetComputerDomain.Name)).GetDirectoryEntry()
-                Dim SecIds As Byte() = DirectCast(de.Properties("objectSid").Value, Byte())
-                Dim secId As New SecurityIdentifier(SecIds, 0)
-                Dim DomainId As New SecurityIdentifier(WellKnownSidType.AccountDomainAdminsSid, secId)
+                Dim DomainSidBytes As Byte() = DirectCast(de.Properties("objectSid").Value, Byte())
+                Dim DomainSid As New SecurityIdentifier(DomainSidBytes, 0)
+                Dim DomainAdminsSid As New SecurityIdentifier(WellKnownSidType.AccountDomainAdminsSid, DomainSid)
                 Dim principal As New WindowsPrincipal(identity)
-                Return (principal.IsInRole(DomainId))
+                Return (principal.IsInRole(DomainAdminsSid))
             End Using
         Catch
             Return False
@@ -92,7 +92,7 @@ Public Class MyProgressBar : Inherits ProgressBar
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         Dim rec As Rectangle = Me.ClientRectangle
 
-        rec.Width = CInt((rec.Width * (CType((Me.Value), Double) / Me.Maximum))) - 2
+        rec.Width = CInt((rec.Width * (Me.Value / Me.Maximum))) - 2
         If Windows.Forms.ProgressBarRenderer.IsSupported Then _
             Windows.Forms.ProgressBarRenderer.DrawHorizontalBar(e.Graphics, Me.ClientRectangle)
         rec.Height = rec.Height - 2
