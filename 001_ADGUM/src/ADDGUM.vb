@@ -14,12 +14,10 @@ Public Class ADDGUM
 
         End Sub
         Public Shared Sub EnableDoubleBuffer(ByVal control As Control)
-            ' Reading the current extended style first keeps any styles already set. &H1037 is
-            ' ListViewMessages.GetExtendedStyle (&H1000 + 55), and &H1036 is SetExtendedStyle
-            ' (&H1000 + 54).
-            Dim strl As ListViewExtendedStyles = CType(SendMessage(control.Handle, &H1037, 0, 0), ListViewExtendedStyles)
-            strl = strl Or ListViewExtendedStyles.DoubleBuffer Or ListViewExtendedStyles.BorderSelect
-            SendMessage(control.Handle, &H1036, 0, strl)
+            ' Reading the current extended style first keeps any styles already set.
+            Dim styles As ListViewExtendedStyles = CType(SendMessage(control.Handle, ListViewMessages.GetExtendedStyle, 0, 0), ListViewExtendedStyles)
+            styles = styles Or ListViewExtendedStyles.DoubleBuffer Or ListViewExtendedStyles.BorderSelect
+            SendMessage(control.Handle, ListViewMessages.SetExtendedStyle, 0, styles)
         End Sub
         <DllImport("user32.dll", CharSet:=CharSet.Auto)>
         Private Shared Function SendMessage(ByVal handle As IntPtr, ByVal messg As Int32, ByVal wparam As Int32, ByVal lparam As Int32) As Int32
@@ -100,18 +98,17 @@ Public Class ADDGUM
                                 End If
                                 Dim CN As String = de.Properties.Item("sAMAccountName").Value.ToString()
                                 Dim Description As String = ""
-                                ' Despite its name, this flag means the account is disabled.
                                 ' Disabled accounts are drawn in red.
-                                Dim Expires As Boolean = (uacFlags And UserAccountControl.ADS_UF_ACCOUNTDISABLE) <> 0
+                                Dim Disabled As Boolean = (uacFlags And UserAccountControl.ADS_UF_ACCOUNTDISABLE) <> 0
                                 Dim item As New ListViewItem
                                 If CN.Contains("@") Then
                                     ' Convert from userPrincipalName to sAMAccountName
-                                    CN = CN.Split("@")(0).ToString.Split(":")(1)
+                                    CN = CN.Split("@")(0).Split(":")(1)
                                 End If
                                 If de.Properties.Contains("description") Then
                                     Description = de.Properties.Item("description").Value.ToString()
                                 End If
-                                If Expires Then item.ForeColor = Color.Red
+                                If Disabled Then item.ForeColor = Color.Red
                                 ' Other methods pass this lowercased Name on as the
                                 ' sAMAccountName, not the displayed Text.
                                 item.Name = CN.ToLowerInvariant()
@@ -212,12 +209,12 @@ Public Class ADDGUM
             ' Gone from the directory since the list was filled: no memberships to show.
             If User Is Nothing Then Return
 
-            Using UserPrincipal As PrincipalSearchResult(Of Principal) = User.GetGroups()
+            Using Groups As PrincipalSearchResult(Of Principal) = User.GetGroups()
 
                 ' Get Primary Group
                 PrimaryGroup = GetPrimaryGroupName(UserList.SelectedItems(0).Name).ToLowerInvariant
 
-                For Each group As Principal In UserPrincipal
+                For Each group As Principal In Groups
                     Dim item As New ListViewItem
                     Dim IsPrimaryGroup = PrimaryGroup = (group.Name.ToLowerInvariant())
                     item.Name = group.Name.ToLowerInvariant()
@@ -269,14 +266,14 @@ Public Class ADDGUM
                         ds.PropertiesToLoad.Add("primaryGroupID")
                         ds.PropertiesToLoad.Add("objectSid")
                         Dim result As DirectoryServices.SearchResult = ds.FindOne
-                        Dim SecIdent As New SecurityIdentifier(CType(result.Properties("objectSid")(0), Byte()), 0)
+                        Dim UserSid As New SecurityIdentifier(CType(result.Properties("objectSid")(0), Byte()), 0)
                         ' The primary group is not listed in memberOf, so its SID is built from
                         ' the user's domain SID plus primaryGroupID. For example, a domain SID of
                         ' S-1-5-21-1-2-3 and a primaryGroupID of 1105 give S-1-5-21-1-2-3-1105.
-                        Dim SidSs As SecurityIdentifier = New SecurityIdentifier(SecIdent.AccountDomainSid.ToString & "-" + CType(result.Properties("primaryGroupID")(0), String))
+                        Dim PrimaryGroupSid As SecurityIdentifier = New SecurityIdentifier(UserSid.AccountDomainSid.ToString & "-" + CType(result.Properties("primaryGroupID")(0), String))
                         Dim SidBuilder As New System.Text.StringBuilder
-                        Dim SidBytes(SidSs.BinaryLength - 1) As Byte
-                        SidSs.GetBinaryForm(SidBytes, 0)
+                        Dim SidBytes(PrimaryGroupSid.BinaryLength - 1) As Byte
+                        PrimaryGroupSid.GetBinaryForm(SidBytes, 0)
                         ' objectSid is binary, so the filter needs each byte written as a
                         ' backslash and two hex digits. Hex gives no leading zero, so PadLeft
                         ' turns byte 5 into "\05".
@@ -284,9 +281,9 @@ Public Class ADDGUM
                             SidBuilder.Append("\" + Hex(SidBytes(i)).PadLeft(2, "0"c))
                         Next
                         ds.Filter = "(objectSid=" + SidBuilder.ToString + ")"
-                        Dim resultp As DirectoryServices.SearchResult = ds.FindOne
-                        If Not resultp Is Nothing _
-                        Then PrimaryGroup = Regex.Match(resultp.Path, "(.+/CN=)([^,]+)(.+)").Groups(2).Value
+                        Dim PrimaryGroupResult As DirectoryServices.SearchResult = ds.FindOne
+                        If Not PrimaryGroupResult Is Nothing _
+                        Then PrimaryGroup = Regex.Match(PrimaryGroupResult.Path, "(.+/CN=)([^,]+)(.+)").Groups(2).Value
                     End Using
                 End Using
                 ' Only a non-empty name is cached, so a failed lookup is tried again on the next
